@@ -930,9 +930,11 @@ Public Class Form1
         ' Any other mode value leaves the layout unchanged.
         Select Case mode
             Case 0 ' Source Only
+                splitContainer.Panel1Collapsed = False
                 splitContainer.Panel2Collapsed = True
                 splitContainer.SplitterDistance = Me.Width
             Case 1 ' Preview Only
+                splitContainer.Panel2Collapsed = False
                 splitContainer.Panel1Collapsed = True
             Case 2 ' Both Views
                 splitContainer.Panel1Collapsed = False

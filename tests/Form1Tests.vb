@@ -194,4 +194,14 @@ Public Class Form1Tests
         Assert.Equal({"Save changes before closing?"}, Ui.Answer(AddressOf form.Close, DialogResult.Cancel))
         Assert.True(form.Visible)
     End Sub
+
+    <Fact>
+    Public Sub ViewMenuShowsTheChosenPanes()
+        Dim preview = Ctl(Of WebBrowser)("webBrowser")
+        For Each choice In {"sourceToolStripMenuItem", "previewToolStripMenuItem", "sourceToolStripMenuItem", "bothToolStripMenuItem"}
+            Click(choice)
+            Assert.Equal(choice <> "previewToolStripMenuItem", Editor.Visible)
+            Assert.Equal(choice <> "sourceToolStripMenuItem", preview.Visible)
+        Next
+    End Sub
 End Class
