@@ -518,11 +518,12 @@ Public Class Form1
                 txtContent.Text = System.Text.RegularExpressions.Regex.Replace(txtContent.Text, pattern, replaceText, options)
             End If
         Else
-            ' Simple text search
-            count = txtContent.Text.Split(New String() {searchText}, If(chkMatchCase.Checked, StringSplitOptions.None, StringSplitOptions.None)).Length - 1
+            ' Simple text search; the replacement text goes in as typed.
+            Dim options As RegexOptions = If(chkMatchCase.Checked, RegexOptions.None, RegexOptions.IgnoreCase)
+            count = System.Text.RegularExpressions.Regex.Matches(txtContent.Text, System.Text.RegularExpressions.Regex.Escape(searchText), options).Count
 
             If count > 0 Then
-                txtContent.Text = txtContent.Text.Replace(searchText, replaceText)
+                txtContent.Text = System.Text.RegularExpressions.Regex.Replace(txtContent.Text, System.Text.RegularExpressions.Regex.Escape(searchText), Function(m) replaceText, options)
             End If
         End If
 

@@ -204,4 +204,12 @@ Public Class Form1Tests
             Assert.Equal(choice <> "sourceToolStripMenuItem", preview.Visible)
         Next
     End Sub
+
+    <Fact>
+    Public Sub ReplaceAllWithoutMatchCaseIgnoresCase()
+        Editor.Text = "<DIV></div>"
+        SetFind("div", "$0")
+        Assert.Equal({"Replaced 2 occurrence(s)."}, Click("btnReplaceAll", DialogResult.OK))
+        Assert.Equal("<$0></$0>", Editor.Text)
+    End Sub
 End Class
