@@ -705,6 +705,12 @@ Public Class Form1
 
             ' Handle tags
             If html(i) = "<" AndAlso Not inComment Then
+                Dim nextChar As Char = If(i < html.Length - 1, html(i + 1), " "c)
+                ' A closing tag steps back before its line
+                If nextChar = "/" Then
+                    indentLevel = Math.Max(0, indentLevel - 1)
+                End If
+
                 ' Add newline before opening tag if not first tag
                 If i > 0 AndAlso html(i - 1) = ">" Then
                     sb.AppendLine()
@@ -713,14 +719,14 @@ Public Class Form1
 
                 sb.Append(html(i))
                 inTag = True
+
+                ' An opening tag indents what follows; a "<!" tag such as the doctype does not
+                If nextChar <> "/" AndAlso nextChar <> "!" Then
+                    indentLevel += 1
+                End If
             ElseIf html(i) = ">" AndAlso Not inComment Then
                 sb.Append(html(i))
                 inTag = False
-
-                ' Tag ending with "/>", decrease indent
-                If i > 1 AndAlso html(i - 1) = "/" Then
-                    indentLevel = Math.Max(0, indentLevel - 1)
-                End If
             ElseIf html(i) = "/" AndAlso inTag AndAlso Not inComment Then
                 ' Check if next char is > for self-closing tag
                 If i < html.Length - 1 AndAlso html(i + 1) = ">" Then

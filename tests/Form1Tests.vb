@@ -212,4 +212,13 @@ Public Class Form1Tests
         Assert.Equal({"Replaced 2 occurrence(s)."}, Click("btnReplaceAll", DialogResult.OK))
         Assert.Equal("<$0></$0>", Editor.Text)
     End Sub
+
+    <Fact>
+    Public Sub FormatIndentsNestedTags()
+        Editor.Text = "<!DOCTYPE html><html><body><div><p>Hi</p><br/></div><!-- c --></body></html>"
+        Click("formatHTMLToolStripMenuItem")
+        Assert.Equal({"<!DOCTYPE html>", "<html>", vbTab & "<body>", vbTab & vbTab & "<div>", vbTab & vbTab & vbTab & "<p>Hi</p>",
+                      vbTab & vbTab & vbTab & "<br/>", vbTab & vbTab & "</div><!-- c -->", vbTab & "</body>", "</html>"},
+                     Editor.Text.Split({vbCrLf, vbLf}, StringSplitOptions.None))
+    End Sub
 End Class
