@@ -541,8 +541,8 @@ Public Class Form1
 
     ' Highlight found text temporarily
     Private Sub HighlightFoundText(startIndex As Integer, length As Integer)
-        ' Clear the highlight of the current selection
-        txtContent.SelectionBackColor = defaultBackground
+        ' Clear earlier find highlights
+        ClearFindHighlights()
 
         ' Select the found text
         txtContent.Select(startIndex, length)
@@ -581,6 +581,8 @@ Public Class Form1
         ' Prevent infinite recursion
         If isHighlighting Then Return
 
+        ' Edited or replaced text carries no find highlight
+        ClearFindHighlights()
         isModified = True
         UpdateStatus()
 

@@ -221,4 +221,16 @@ Public Class Form1Tests
                       vbTab & vbTab & vbTab & "<br/>", vbTab & vbTab & "</div><!-- c -->", vbTab & "</body>", "</html>"},
                      Editor.Text.Split({vbCrLf, vbLf}, StringSplitOptions.None))
     End Sub
+
+    <Fact>
+    Public Sub ReplacedTextCarriesNoFindHighlight()
+        Editor.Text = "ab ab"
+        SetFind("ab", "xy")
+        Click("btnFind")
+        Assert.Equal(Color.Yellow, Editor.SelectionBackColor)
+        Click("btnReplace")
+        Assert.Equal("xy ab", Editor.Text)
+        Editor.Select(0, 2)
+        Assert.Equal(Color.White, Editor.SelectionBackColor)
+    End Sub
 End Class
