@@ -966,6 +966,8 @@ Public Class Form1
                 ' Close raises OnFormClosing, which asks again if isModified is still True.
                 Me.Close()
             ElseIf result = DialogResult.No Then
+                ' Drop the changes so that OnFormClosing does not ask a second time
+                isModified = False
                 Me.Close()
             End If
         Else

@@ -233,4 +233,11 @@ Public Class Form1Tests
         Editor.Select(0, 2)
         Assert.Equal(Color.White, Editor.SelectionBackColor)
     End Sub
+
+    <Fact>
+    Public Sub ExitWithoutSavingAsksOnce()
+        Editor.Text = "changed"
+        Assert.Equal({"Save changes before exiting?"}, Click("exitToolStripMenuItem", DialogResult.No))
+        Assert.False(form.Visible)
+    End Sub
 End Class
