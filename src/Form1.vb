@@ -520,10 +520,11 @@ Public Class Form1
         Else
             ' Simple text search; the replacement text goes in as typed.
             Dim options As RegexOptions = If(chkMatchCase.Checked, RegexOptions.None, RegexOptions.IgnoreCase)
-            count = System.Text.RegularExpressions.Regex.Matches(txtContent.Text, System.Text.RegularExpressions.Regex.Escape(searchText), options).Count
+            Dim pattern As String = System.Text.RegularExpressions.Regex.Escape(searchText)
+            count = System.Text.RegularExpressions.Regex.Matches(txtContent.Text, pattern, options).Count
 
             If count > 0 Then
-                txtContent.Text = System.Text.RegularExpressions.Regex.Replace(txtContent.Text, System.Text.RegularExpressions.Regex.Escape(searchText), Function(m) replaceText, options)
+                txtContent.Text = System.Text.RegularExpressions.Regex.Replace(txtContent.Text, pattern, Function(m) replaceText, options)
             End If
         End If
 
