@@ -482,8 +482,8 @@ Public Class Form1
             FindText(sender, e)
         End If
 
-        ' If there's still a selection, replace it
-        If txtContent.SelectionLength > 0 Then
+        ' If the selection is now a match, replace it
+        If txtContent.SelectionLength > 0 AndAlso txtContent.SelectedText.Equals(txtFind.Text, If(chkMatchCase.Checked, StringComparison.CurrentCulture, StringComparison.CurrentCultureIgnoreCase)) Then
             txtContent.SelectedText = txtReplace.Text
             isModified = True
             UpdateStatus()

@@ -173,6 +173,11 @@ Public Class Form1Tests
         Ui.Press(Ctl(Of TextBox)("txtReplace"), Keys.Enter)
         Assert.Equal("dog dog cat", Editor.Text)
         Assert.Equal("Modified", Status())
+
+        Editor.Select(0, 3)
+        SetFind("zz", "x")
+        Assert.Equal({"Cannot find ""zz"""}, Click("btnReplace", DialogResult.OK))
+        Assert.Equal("dog dog cat", Editor.Text)
     End Sub
 
     <Fact>
