@@ -820,6 +820,7 @@ Public Class Form1
 
             If result = DialogResult.Yes Then
                 SaveFile(sender, e)
+                If isModified Then Return
             ElseIf result = DialogResult.Cancel Then
                 Return
             End If
@@ -896,6 +897,7 @@ Public Class Form1
 
             If result = DialogResult.Yes Then
                 SaveFile(sender, e)
+                If isModified Then Return
             ElseIf result = DialogResult.Cancel Then
                 Return
             End If
@@ -998,6 +1000,7 @@ Public Class Form1
 
             If result = DialogResult.Yes Then
                 SaveFile(Nothing, EventArgs.Empty)
+                e.Cancel = isModified
             ElseIf result = DialogResult.Cancel Then
                 e.Cancel = True
             End If

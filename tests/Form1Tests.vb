@@ -58,6 +58,8 @@ Public Class Form1Tests
         Editor.Text = "changed"
         Assert.Equal({"Current file has been modified. Save changes?"}, Click("btnNew", DialogResult.Cancel))
         Assert.Equal("changed", Editor.Text)
+        Assert.Equal({"Current file has been modified. Save changes?"}, Click("btnNew", DialogResult.Yes, DialogResult.Cancel))
+        Assert.Equal("changed", Editor.Text)
         Assert.Equal({"Current file has been modified. Save changes?"}, Click("newToolStripMenuItem", DialogResult.No))
         Assert.StartsWith("<!DOCTYPE html>", Editor.Text)
         Assert.Equal("Ready", Status())
@@ -197,6 +199,8 @@ Public Class Form1Tests
     Public Sub ClosingAModifiedDocumentAsksFirst()
         Editor.Text = "changed"
         Assert.Equal({"Save changes before closing?"}, Ui.Answer(AddressOf form.Close, DialogResult.Cancel))
+        Assert.True(form.Visible)
+        Assert.Equal({"Save changes before closing?"}, Ui.Answer(AddressOf form.Close, DialogResult.Yes, DialogResult.Cancel))
         Assert.True(form.Visible)
     End Sub
 
