@@ -832,11 +832,12 @@ Public Class Form1
 
             If openDialog.ShowDialog() = DialogResult.OK Then
                 Try
+                    Dim fileText As String = System.IO.File.ReadAllText(openDialog.FileName)
                     ' Set the path before the name box changes, because FileNameChanged calls
                     ' UpdateStatus, which reads currentFilePath to build the status text.
                     currentFilePath = openDialog.FileName
                     txtFileName.Text = System.IO.Path.GetFileName(currentFilePath)
-                    txtContent.Text = System.IO.File.ReadAllText(currentFilePath)
+                    txtContent.Text = fileText
                     ' Clear the flag only after both Text assignments above, because each one
                     ' raises a change handler that sets isModified to True.
                     isModified = False

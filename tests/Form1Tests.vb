@@ -80,6 +80,12 @@ Public Class Form1Tests
         Assert.Empty(Click("openToolStripMenuItem", second))
         Assert.Equal("<b>x</b>", Editor.Text)
         Assert.Equal("Ready - other.htm", Status())
+
+        Using locked As New FileStream(first, FileMode.Open, FileAccess.Read, FileShare.None)
+            Assert.StartsWith("Error opening file: ", Click("btnOpen", first, DialogResult.OK).Single())
+        End Using
+        Assert.Equal("other.htm", Ctl(Of TextBox)("txtFileName").Text)
+        Assert.Equal("Ready - other.htm", Status())
     End Sub
 
     <Fact>
