@@ -515,7 +515,7 @@ Public Class Form1
             If count > 0 Then
                 ' Assigning Text replaces the whole content and raises ContentChanged before the
                 ' explicit highlighting below.
-                txtContent.Text = System.Text.RegularExpressions.Regex.Replace(txtContent.Text, pattern, replaceText, options)
+                txtContent.Text = System.Text.RegularExpressions.Regex.Replace(txtContent.Text, pattern, Function(m) replaceText, options)
             End If
         Else
             ' Simple text search; the replacement text goes in as typed.
@@ -641,10 +641,10 @@ Public Class Form1
         txtContent.SelectionStart = 0
 
         Dim patterns As New Dictionary(Of String, Color) From {
-        {"<!--.*?-->", commentColor},           ' Comments
         {"<\s*[^>]+>", tagColor},               ' All HTML tags
         {"\b(\w+)\s*=", attributeColor},        ' Attribute names
-        {"=\s*[""'][^""']*[""']", valueColor}   ' Attribute values in quotes
+        {"=\s*[""'][^""']*[""']", valueColor},  ' Attribute values in quotes
+        {"<!--.*?-->", commentColor}            ' Comments, last so that no tag colour covers them
     }
 
         ' Apply highlighting for each pattern
