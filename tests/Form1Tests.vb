@@ -189,7 +189,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ReplaceAllWithMatchCase()
+    Public Sub ReplaceAllReplacesEachMatch()
         Editor.Text = "Cat cat category"
         SetFind("cat", "dog", matchCase:=True)
         Assert.Equal({"Replaced 2 occurrence(s)."}, Click("btnReplaceAll", DialogResult.OK))
@@ -199,6 +199,11 @@ Public Class Form1Tests
         SetFind("cat", "dog", matchCase:=True, wholeWord:=True)
         Assert.Equal({"Replaced 1 occurrence(s)."}, Click("btnReplaceAll", DialogResult.OK))
         Assert.Equal("Cat dog category", Editor.Text)
+
+        Editor.Text = "<DIV></div>"
+        SetFind("div", "$0")
+        Assert.Equal({"Replaced 2 occurrence(s)."}, Click("btnReplaceAll", DialogResult.OK))
+        Assert.Equal("<$0></$0>", Editor.Text)
     End Sub
 
     <Fact>
@@ -218,14 +223,6 @@ Public Class Form1Tests
             Assert.Equal(choice <> "previewToolStripMenuItem", Editor.Visible)
             Assert.Equal(choice <> "sourceToolStripMenuItem", preview.Visible)
         Next
-    End Sub
-
-    <Fact>
-    Public Sub ReplaceAllWithoutMatchCaseIgnoresCase()
-        Editor.Text = "<DIV></div>"
-        SetFind("div", "$0")
-        Assert.Equal({"Replaced 2 occurrence(s)."}, Click("btnReplaceAll", DialogResult.OK))
-        Assert.Equal("<$0></$0>", Editor.Text)
     End Sub
 
     <Fact>
