@@ -502,7 +502,6 @@ Public Class Form1
 
         Dim searchText As String = txtFind.Text
         Dim replaceText As String = txtReplace.Text
-        Dim comparisonType As StringComparison = If(chkMatchCase.Checked, StringComparison.CurrentCulture, StringComparison.CurrentCultureIgnoreCase)
         Dim count As Integer = 0
 
         ' Handle whole word search
@@ -607,10 +606,9 @@ Public Class Form1
 
     ' Syntax highlighting - preserves cursor position and selection
     Private Sub ApplySyntaxHighlighting()
-        ' Store current selection and scroll position
+        ' Store current selection
         Dim currentSelectionStart As Integer = txtContent.SelectionStart
         Dim currentSelectionLength As Integer = txtContent.SelectionLength
-        Dim firstVisibleChar As Integer = txtContent.GetCharIndexFromPosition(New Point(0, 0))
 
         ' Disable events to prevent recursion
         RemoveHandler txtContent.TextChanged, AddressOf ContentChanged
@@ -633,7 +631,6 @@ Public Class Form1
     Private Sub HighlightHTML()
         ' Save the current text
         Dim currentText As String = txtContent.Text
-        Dim originalSelectionStart As Integer = 0
 
         ' Reset formatting for the entire document
         txtContent.SelectAll()
